@@ -163,6 +163,7 @@ Public Class FrmConfig
         End If
 
         ' Same mapping as on closing, so LimiteLastCall follows the slider while the form is open.
+        If Not Chargee Then Exit Sub
         If TrackBarLastCall.Value >= TrackBarLastCall.Maximum Then
             LimiteLastCall = 10000
         Else

@@ -1,6 +1,5 @@
 Imports Microsoft.WindowsMobile.DirectX
 Imports Microsoft.WindowsMobile.DirectX.Direct3D
-Imports System.Drawing.Drawing2D
 
 Public Class FrmMain
 
@@ -111,6 +110,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub FrmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        GFXMain = Me.CreateGraphics
         If Charge Then ReDraw()
     End Sub
 
@@ -272,7 +272,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub FrmMain_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-        If Charge Then
+        If Charge And e.Button <> MouseButtons.None Then
             Select Case AfficheQuoi
                 Case "Contacts"
                     ' Example: PosY = -100 and a press at y = 200 give PosYPre = 300. Moving to y
@@ -790,8 +790,8 @@ Public Class FrmMain
         LePen.Width = 3
         LePen.Color = Color.Green
 
-        GFXMain.DrawEllipse(LePen, X - TailleMaxDefault / 3, y - TailleMaxDefault / 3, TailleMaxDefault / 1.5, TailleMaxDefault / 1.5)
-        GFXMain.DrawEllipse(LePen, X - TailleMaxDefault / 2.5, y - TailleMaxDefault / 2.5, TailleMaxDefault / 1.25, TailleMaxDefault / 1.25)
+        GFXMain.DrawEllipse(LePen, New Rectangle(X - TailleMaxDefault / 3, y - TailleMaxDefault / 3, TailleMaxDefault / 1.5, TailleMaxDefault / 1.5))
+        GFXMain.DrawEllipse(LePen, New Rectangle(X - TailleMaxDefault / 2.5, y - TailleMaxDefault / 2.5, TailleMaxDefault / 1.25, TailleMaxDefault / 1.25))
     End Sub
 
     ''' <summary>

@@ -72,7 +72,7 @@ Module ModOutlook
             Dim LaPictureTempo As Image = Nothing
             ' The picture is re-encoded as JPEG in a fixed temporary file, overwritten on each
             ' call.
-            LeFileNameTempo = AppPath & "\Tempo.jpg"
+            LeFileNameTempo = IO.Path.Combine(AppPath, "Tempo.jpg")
             Try
                 LaPictureTempo = New Bitmap(LaPicture)
             Catch ex As Exception

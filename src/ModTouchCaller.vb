@@ -5,7 +5,7 @@ Imports Microsoft.WindowsMobile.PocketOutlook
 Imports TouchCaller.ModOutlook
 Imports Microsoft.WindowsMobile.Telephony
 Module ModTouchCaller
-    Public AppPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase)
+    Public AppPath As String = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)
     Public Version As String = "TouchCaller V 1.0.11"
     Public InfoPlancheContactAlpha As StrucPlancheContacts
     Public InfoPlancheContactFavoris As StrucPlancheContacts
@@ -85,8 +85,6 @@ Module ModTouchCaller
     Sub InitProg()
 
 
-        ' CodeBase yields a directory starting with the 6-character "file:\" prefix. It is removed
-        ' so AppPath works as a plain file path for the config and language files.
         If Mid(AppPath, 1, 6) = "file:\" Then AppPath = Mid(AppPath, 7)
 
         ContactsFavoris = CStr(LoadConfig(ContactsFavoris, "ContactsFavoris"))
@@ -313,6 +311,7 @@ Module ModTouchCaller
                 FileEcranToday = File_Selected(0)
             End If
         End If
+        FileEcranToday = FileEcranToday.Replace("\", Path.DirectorySeparatorChar)
 
     End Function
 End Module

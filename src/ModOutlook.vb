@@ -110,20 +110,20 @@ Module ModOutlook
     ''' entry and moves it to the end.
     ''' </summary>
     Public Sub AddFavoris(ByVal Oid As Long)
-        ContactsFavoris = ContactsFavoris.Replace("," & Oid.ToString, "")
+        ContactsFavoris = (ContactsFavoris & ",").Replace("," & Oid.ToString & ",", ",").TrimEnd(","c)
         ContactsFavoris &= ("," & Oid.ToString)
         SaveConfig(ContactsFavoris, "ContactsFavoris")
     End Sub
 
     Public Function IsFavoris(ByVal Oid As Long) As Boolean
-        If InStr(ContactsFavoris, "," & Oid.ToString, CompareMethod.Text) > 0 Then
+        If InStr(ContactsFavoris & ",", "," & Oid.ToString & ",", CompareMethod.Text) > 0 Then
             Return True
         End If
         Return False
     End Function
 
     Public Sub DeleteFavoris(ByVal Oid As Long)
-        ContactsFavoris = ContactsFavoris.Replace("," & Oid.ToString, "")
+        ContactsFavoris = (ContactsFavoris & ",").Replace("," & Oid.ToString & ",", ",").TrimEnd(","c)
         SaveConfig(ContactsFavoris, "ContactsFavoris")
     End Sub
 

@@ -239,13 +239,13 @@ Namespace Microsoft.WindowsMobile.PocketOutlook
         ''' The phone's contact view: the name and the numbers in a message.
         ''' </summary>
         Public Sub ShowDialog()
-            Dim Texte As String = FileAs
+            Dim Texte As String = ""
             For Each Colonne As DataColumn In Ligne.Table.Columns
                 If Colonne.ColumnName.EndsWith("TelephoneNumber") AndAlso Champ(Colonne.ColumnName) <> "" Then
-                    Texte &= vbCrLf & Champ(Colonne.ColumnName)
+                    Texte &= Champ(Colonne.ColumnName) & vbCrLf
                 End If
             Next
-            MessageBox.Show(Texte, "Contact")
+            MessageBox.Show(Texte, FileAs)
         End Sub
     End Class
 

@@ -65,7 +65,9 @@ Module Essai
     Public Function Demarre(Optional ByVal Reglages As Action = Nothing) As FrmEssai
         LangueTrad = "Français"
         ContactsFavoris = ""
+        FileImFond = ""
         SaveConfig(LangueTrad, "LangueTrad")
+        SaveConfig(FileImFond, "FileImFond")
         SaveConfig(ContactsFavoris, "ContactsFavoris")
         SaveConfig("Contacts", "AfficheQuoi")
         SaveConfig("ABC", "AlphaEnCours")
@@ -96,7 +98,7 @@ Module Essai
         Dim Vu As Integer
         AddHandler Minuterie.Tick, Sub()
                                        For Each Dialogue As Form In Application.OpenForms
-                                           If TypeOf Dialogue Is T AndAlso Not TypeOf Dialogue Is FrmMain AndAlso Dialogue.Visible Then
+                                           If TypeOf Dialogue Is T AndAlso Not TypeOf Dialogue Is FrmMain AndAlso Dialogue.Visible AndAlso Not Dialogue.InvokeRequired Then
                                                ' Once the dialog has settled (its loading pumps events too).
                                                Vu += 1
                                                If Vu < 5 Then Exit Sub

@@ -209,6 +209,7 @@ Public Class TachesTests
                      Assert.NotNull(APropos)
                      Assert.True(File.Exists(Config("FileImFond")))
                      Assert.EndsWith("stwater_240_320.png", Config("FileImFond"))
+                     Assert.Equal(Color.FromArgb(48, 80, 112).ToArgb, ImFond.GetPixel(1, 1).ToArgb)
                      Assert.Equal("True", Config("TriParNom"))
                      Assert.Equal("5", Config("LimiteLastCall"))
                      Assert.Equal("80", Config("TailleMaxDefault"))

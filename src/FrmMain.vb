@@ -110,6 +110,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub FrmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+        ' A new surface of the form's new size for every draw.
         GFXMain = Me.CreateGraphics
         If Charge Then ReDraw()
     End Sub
@@ -272,6 +273,7 @@ Public Class FrmMain
     End Sub
 
     Private Sub FrmMain_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
+        ' Only a finger on the screen moves the board; a pointer passing over it does not.
         If Charge And e.Button <> MouseButtons.None Then
             Select Case AfficheQuoi
                 Case "Contacts"

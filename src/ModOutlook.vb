@@ -132,7 +132,8 @@ Module ModOutlook
         Dim Res As New Contact
         Dim ListeStrucEvent As ContactCollection
         ' The first match is used; 0 means no contact has this FileAs.
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[FileAs] =""" & LeFileName & """")
+        ' A double quote inside the name is doubled, so the literal stays whole.
+        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[FileAs] =""" & LeFileName.Replace("""", """""") & """")
         If ListeStrucEvent.Count > 0 Then
             Res = ListeStrucEvent(0)
             Return CLng(Res.ItemId.ToString)
@@ -212,7 +213,7 @@ Module ModOutlook
     End Function
 
     Public Function FiltreLastCall() As String
-        Dim UnXmlReader As Phone.CallLog
+        Dim UnXmlReader As Phone.CallLog = Nothing
         Dim i As Long
         Dim Res As String = ""
         Try
@@ -221,13 +222,17 @@ Module ModOutlook
                 ' Callers that have no matching contact add "[Oid] = 0".
                 Res &= " OR [Oid] = " & OutlookOidByFileName(UnXmlReader(CInt(i)).Name).ToString
             Next
-            UnXmlReader.Dispose()
-            If Res.Length > 0 Then
-                Res = Mid(Res, 5)
-            End If
         Catch ex As Exception
 
+        Finally
+            If UnXmlReader IsNot Nothing Then UnXmlReader.Dispose()
         End Try
+        ' Mid removes the leading " OR "; an empty log still yields a valid condition.
+        If Res.Length > 0 Then
+            Res = Mid(Res, 5)
+        Else
+            Res = "[Oid] = 0"
+        End If
         Return "(" & Res & ")"
     End Function
 

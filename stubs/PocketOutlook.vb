@@ -76,14 +76,19 @@ Namespace Microsoft.WindowsMobile.PocketOutlook
         End Sub
 
         ''' <summary>
-        ''' [Col] ="x" becomes [Col] ='x' (an apostrophe inside a literal is doubled); the text
-        ''' compares without case, and the contacts come in FileAs order.
+        ''' [Col] ="x" becomes [Col] ='x' (an apostrophe inside a literal is doubled, a doubled
+        ''' double quote stands for one); the text compares without case, and the contacts come
+        ''' in FileAs order.
         ''' </summary>
         Public Function Restrict(ByVal Filtre As String) As ContactCollection
             Dim Res As New StringBuilder
             Dim DansTexte As Boolean
-            For Each Lettre As Char In Filtre
-                If Lettre = """"c Then
+            For I As Integer = 0 To Filtre.Length - 1
+                Dim Lettre As Char = Filtre(I)
+                If Lettre = """"c And DansTexte And Filtre.Substring(I + 1).StartsWith("""") Then
+                    Res.Append(""""c)
+                    I += 1
+                ElseIf Lettre = """"c Then
                     Res.Append("'"c)
                     DansTexte = Not DansTexte
                 ElseIf Lettre = "'"c And DansTexte Then

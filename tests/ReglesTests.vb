@@ -82,6 +82,18 @@ Public Class FiltresTests
         Assert.Equal({11L}, ListeContactOutlook(FiltreOutlookFavoris()).Select(Function(C) C.Oid).ToArray)
         ContactsFavoris = ""
     End Sub
+
+    <Fact>
+    Public Sub UnJournalVideDonneUnFiltreValide()
+        Dim Journal As String = Path.Combine(AppPath, "CallLog.xml")
+        Dim Avant As String = File.ReadAllText(Journal)
+        File.WriteAllText(Journal, "<CallLog />")
+        Try
+            Assert.Empty(ListeContactOutlook(FiltreLastCall()))
+        Finally
+            File.WriteAllText(Journal, Avant)
+        End Try
+    End Sub
 End Class
 
 Public Class EcransTests

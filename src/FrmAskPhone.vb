@@ -6,10 +6,14 @@ Imports ClsTAdr = Microsoft.WindowsMobile.PocketOutlook.EmailAddress
 Public Class FrmAskPhone
 
     ''' <summary>
-    ''' Painting draws through this Graphics, made once with the form, not the one in
-    ''' PaintEventArgs.
+    ''' Painting draws through this Graphics, made once with the form and released with it, not
+    ''' the one in PaintEventArgs.
     ''' </summary>
     Private GFX As System.Drawing.Graphics = Me.CreateGraphics
+
+    Private Sub FrmAskPhone_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        GFX.Dispose()
+    End Sub
 
     Private Sub FrmAskPhone_Load(ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles MyBase.Load

@@ -133,17 +133,18 @@ Public Class FrmConfig
 
             ' An empty file name means no picture was chosen, and the setting is kept.
             If Selecteur.FileName <> "" Then
-                FileImFond = Selecteur.FileName
-                SaveConfig(FileImFond, "FileImFond")
-
-                If File.Exists(FileImFond) Then
+                If File.Exists(Selecteur.FileName) Then
                     Try
-                        ' The image is detached from the PictureBox before the bitmap it shows is
-                        ' disposed; if loading fails, the box stays empty.
+                        ' The new bitmap is loaded first, then the image is detached from the
+                        ' PictureBox before the bitmap it shows is disposed; a file that cannot
+                        ' be loaded keeps the background and its setting.
+                        Dim LeFond As New Bitmap(Selecteur.FileName)
                         PictureBox1.Image = Nothing
                         ImFond.Dispose()
-                        ImFond = New Bitmap(FileImFond)
+                        ImFond = LeFond
                         PictureBox1.Image = ImFond
+                        FileImFond = Selecteur.FileName
+                        SaveConfig(FileImFond, "FileImFond")
                     Catch ex As Exception
                     End Try
                 End If

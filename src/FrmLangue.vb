@@ -9,9 +9,9 @@ Public Class FrmLangue
 
     Private Sub FrmLangue_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
 
-        ' Runs on every activation, so returning to this form resets the choice to the first
-        ' language. It throws if TradLangDispo returned no languages.
-        ComboBoxLangue.SelectedIndex = 0
+        ' The first activation selects the first language; a later one keeps the choice. It
+        ' throws if TradLangDispo returned no languages.
+        If ComboBoxLangue.SelectedIndex < 0 Then ComboBoxLangue.SelectedIndex = 0
         DoEvents()
 
     End Sub

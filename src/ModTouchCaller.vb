@@ -12,7 +12,7 @@ Module ModTouchCaller
     Public InfoPlancheLastCall As StrucPlancheContacts
     Public ContactSelectionne As Contact
 
-    Public RetourLigne As String = Chr(10) & Chr(13)
+    Public RetourLigne As String = Chr(13) & Chr(10)
 
     Public TailleMaxDefault As Integer = -1
 

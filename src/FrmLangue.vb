@@ -32,12 +32,12 @@ Public Class FrmLangue
     End Sub
     Private Sub ChargeLangue()
         ComboBoxLangue.Items.Clear()
-        Dim strl() As String
+        Dim LesLangues() As String
 
-        strl = TradLangDispo()
+        LesLangues = TradLangDispo()
 
-        For Each atz As String In strl
-            ComboBoxLangue.Items.Add(atz)
+        For Each Langue As String In LesLangues
+            ComboBoxLangue.Items.Add(Langue)
         Next
         
 

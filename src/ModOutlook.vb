@@ -213,19 +213,19 @@ Module ModOutlook
     End Function
 
     Public Function FiltreLastCall() As String
-        Dim UnXmlReader As Phone.CallLog = Nothing
+        Dim Journal As Phone.CallLog = Nothing
         Dim i As Long
         Dim Res As String = ""
         Try
-            UnXmlReader = New Phone.CallLog
-            For i = 0 To UnXmlReader.Count - 1
+            Journal = New Phone.CallLog
+            For i = 0 To Journal.Count - 1
                 ' Callers that have no matching contact add "[Oid] = 0".
-                Res &= " OR [Oid] = " & OutlookOidByFileName(UnXmlReader(CInt(i)).Name).ToString
+                Res &= " OR [Oid] = " & OutlookOidByFileName(Journal(CInt(i)).Name).ToString
             Next
         Catch ex As Exception
 
         Finally
-            If UnXmlReader IsNot Nothing Then UnXmlReader.Dispose()
+            If Journal IsNot Nothing Then Journal.Dispose()
         End Try
         ' Mid removes the leading " OR "; an empty log still yields a valid condition.
         If Res.Length > 0 Then

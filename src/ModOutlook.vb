@@ -12,7 +12,7 @@ Module ModOutlook
     Public Function ListeContactOutlook(Optional ByVal Condition As String = "", Optional ByVal UniquementTelephone As Boolean = True) As StrucContactLight()
         Dim Res() As StrucContactLight
         ReDim Res(-1)
-        Dim ListeStrucEvent As ContactCollection
+        Dim ListeContacts As ContactCollection
         ' By default only contacts with a non-empty FileAs are listed.
         If Condition = "" Then Condition = "[FileAs] <>"""""
         Dim i As Long
@@ -31,8 +31,8 @@ Module ModOutlook
             Filtrephone &= " [CarTelephoneNumber]<>"""" )"
             Condition &= Filtrephone
         End If
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict(Condition)
-        For Each LeContact In ListeStrucEvent
+        ListeContacts = OutlookSession.Contacts.Items.Restrict(Condition)
+        For Each LeContact In ListeContacts
             i += 1
             ' The array grows by one per contact and stays empty when nothing matches.
             ReDim Preserve Res(i - 1)
@@ -57,17 +57,17 @@ Module ModOutlook
     Public Function OutlookID(ByVal ID As Long) As Contact
         ' A new empty Contact is returned when the id is not found, never Nothing.
         Dim Res As New Contact
-        Dim ListeStrucEvent As ContactCollection
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
-        If ListeStrucEvent.Count > 0 Then Res = ListeStrucEvent(0)
+        Dim ListeContacts As ContactCollection
+        ListeContacts = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
+        If ListeContacts.Count > 0 Then Res = ListeContacts(0)
         Return Res
     End Function
 
     Public Sub ChangePictureOutlookID(ByVal ID As Long, ByVal LaPicture As String)
-        Dim ListeStrucEvent As ContactCollection
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
-        If ListeStrucEvent.Count > 0 Then
-            Dim UnContact As Contact = ListeStrucEvent(0)
+        Dim ListeContacts As ContactCollection
+        ListeContacts = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
+        If ListeContacts.Count > 0 Then
+            Dim UnContact As Contact = ListeContacts(0)
             Dim LeFileNameTempo As String
             Dim LaPictureTempo As Image = Nothing
             ' The picture is re-encoded as JPEG in a fixed temporary file, overwritten on each
@@ -97,10 +97,10 @@ Module ModOutlook
 
     Public Sub VoirOutlookID(ByVal ID As Long)
         Dim Res As New Contact
-        Dim ListeStrucEvent As ContactCollection
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
-        If ListeStrucEvent.Count > 0 Then
-            Res = ListeStrucEvent(0)
+        Dim ListeContacts As ContactCollection
+        ListeContacts = OutlookSession.Contacts.Items.Restrict("[Oid] = " & ID.ToString)
+        If ListeContacts.Count > 0 Then
+            Res = ListeContacts(0)
             Res.ShowDialog()
         End If
     End Sub
@@ -130,12 +130,12 @@ Module ModOutlook
 
     Public Function OutlookOidByFileName(ByVal LeFileName As String) As Long
         Dim Res As New Contact
-        Dim ListeStrucEvent As ContactCollection
+        Dim ListeContacts As ContactCollection
         ' The first match is used; 0 means no contact has this FileAs.
         ' A double quote inside the name is doubled, so the literal stays whole.
-        ListeStrucEvent = OutlookSession.Contacts.Items.Restrict("[FileAs] =""" & LeFileName.Replace("""", """""") & """")
-        If ListeStrucEvent.Count > 0 Then
-            Res = ListeStrucEvent(0)
+        ListeContacts = OutlookSession.Contacts.Items.Restrict("[FileAs] =""" & LeFileName.Replace("""", """""") & """")
+        If ListeContacts.Count > 0 Then
+            Res = ListeContacts(0)
             Return CLng(Res.ItemId.ToString)
 
         End If

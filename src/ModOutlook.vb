@@ -145,7 +145,6 @@ Module ModOutlook
     Public Function FiltreContactsOutlook(ByVal Base As String) As String
         Dim ColonneLastName As String
         Dim ColonneFirstName As String
-        Dim ColonneTempTriNom As Boolean = True
         If Base = "" Then Base = "ABC"
         Dim Res As String = ""
         Dim BaseCourte As String
@@ -161,7 +160,7 @@ Module ModOutlook
             Case False
                 ColonneLastName = "[FirstName]"
                 ColonneFirstName = "[LastName]"
-            Case ColonneTempTriNom
+            Case True
                 ColonneLastName = "[LastName]"
                 ColonneFirstName = "[FirstName]"
 

@@ -850,9 +850,9 @@ Public Class FrmMain
         ' Vertex buffers go to the pool chosen by whether the device supports vertex buffers in
         ' video memory.
         If (currentCaps.SurfaceCaps.SupportsVidVertexBuffer) Then
-            m_vbPool = CType(0, Pool)
+            m_vbPool = Pool.VideoMemory
         Else
-            m_vbPool = CType(1, Pool)
+            m_vbPool = Pool.SystemMemory
         End If
         ' The buffers are rebuilt for each transition, because their sizes come from the current
         ' face images.

@@ -327,7 +327,7 @@ Public Class FrmMain
             If ActiveSlide Then
                 Dim delai As Integer = 100
                 Dim Increment As Integer = 40
-                Dim Etape As Integer, InverseCoeff As Integer
+                Dim Etape As Integer
                 Dim LeX As Integer, LeY As Integer
                 HiResTimer.StopTimer()
                 If CountMove > SensTouch Then
@@ -360,12 +360,12 @@ Public Class FrmMain
                                 delai += Increment
                                 ReDraw()
                         End Select
-                        ' InverseCoeff holds the next X step. The stop test uses whichever axis is
+                        ' LeX and LeY hold the next steps. The stop test uses whichever axis is
                         ' moving faster.
-                        InverseCoeff = Math.Abs(VitesseXFinal) / delai
+                        LeX = Math.Abs(VitesseXFinal) / delai
                         LeY = Math.Abs(VitesseYFinal) / delai
-                        If InverseCoeff > LeY Then
-                            If InverseCoeff < 1 Then Exit For
+                        If LeX > LeY Then
+                            If LeX < 1 Then Exit For
                         Else
                             If LeY < 1 Then Exit For
                         End If
